@@ -154,3 +154,8 @@ Public Module Lokalisierung
     Private ReadOnly Originale As New Dictionary(Of Control, String)
 
 End Module
+
+Public Enum AnzeigeSprache
+    Deutsch
+    Englisch
+End Enum
