@@ -42,7 +42,7 @@ Public Module Installation
     Public Sub Installieren(zielordner As String, desktop As Boolean, startmenue As Boolean)
         Dim ziel As String = Path.GetFullPath(zielordner)
         Directory.CreateDirectory(ziel)
-        Dim quelle As String = Path.GetDirectoryName(Application.ExecutablePath)
+        Dim quelle As String = Path.GetDirectoryName(GetType(Installation).Assembly.Location)
         For Each datei In Directory.GetFiles(quelle, "*", SearchOption.AllDirectories)
             Dim kopie As String = Path.Combine(ziel, datei.Substring(quelle.Length).TrimStart(Path.DirectorySeparatorChar))
             Directory.CreateDirectory(Path.GetDirectoryName(kopie))
