@@ -7,7 +7,7 @@ Public Class DesignerTests
     Private ReadOnly _kultur As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
 
     Public Sub New()
-        Lokalisierung.AktuelleSprache = AnzeigeSprache.Deutsch
+        Umgebung.Deutsch()
         _form = Umgebung.Zeigen(_designer)
     End Sub
 

@@ -4,7 +4,7 @@ Public Class StromplanTests
     Private Shared ReadOnly ZweiSchritte As ProfilSchritt() = {New ProfilSchritt(200D, TimeSpan.FromSeconds(20)), New ProfilSchritt(300D, TimeSpan.FromSeconds(15))}
 
     Public Sub New()
-        Lokalisierung.AktuelleSprache = AnzeigeSprache.Deutsch
+        Umgebung.Deutsch()
         For Each name In Database.GetProgrammNamen()
             Database.ProgrammLoeschen(name)
         Next

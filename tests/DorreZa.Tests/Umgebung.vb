@@ -19,6 +19,12 @@ Public Class Umgebung
         Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", Path.Combine(Ordner, "desktop"))
     End Sub
 
+    ''' <summary>German texts, as the program shows them after the user chose German.</summary>
+    Public Shared Sub Deutsch()
+        Database.EinstellungSchreiben("Anzeige.Sprache", "de")
+        Lokalisierung.AktuelleSprache = AnzeigeSprache.Deutsch
+    End Sub
+
     ''' <summary>Pumps the message loop until the condition holds, for at most the given time.</summary>
     Public Shared Sub Warten(bedingung As Func(Of Boolean), Optional sekunden As Double = 10)
         Dim ende = Date.Now.AddSeconds(sekunden)
@@ -63,12 +69,13 @@ Public Class Umgebung
                 bekannt.Add(dialog)
                 titel.Add(dialog.Text)
                 Dim antwort = offen.Dequeue()
-                Dim eingabe = Alle(dialog).OfType(Of TextBox)().FirstOrDefault()
+                Dim eingabe = Alle(dialog).FirstOrDefault(Function(c) TypeOf c Is TextBox OrElse (TypeOf c Is ComboBox AndAlso DirectCast(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown))
                 If eingabe IsNot Nothing Then
                     eingabe.Text = antwort
-                    antwort = "OK"
+                    DirectCast(dialog.AcceptButton, Button).PerformClick()
+                Else
+                    Alle(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = antwort).PerformClick()
                 End If
-                Alle(dialog).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = antwort).PerformClick()
             End Sub
         timer.Start()
         Return titel
@@ -90,7 +97,8 @@ Public Class Geraeteleitung
     Public Const ProgrammPort As String = "/dev/ttyUSB9"
     Public ReadOnly Befehle As New List(Of String)
     Public Property Frame As String
-    Public Property Antworten As Boolean = True
+    ''' <summary>Turns the confirmation of a command into this text when set.</summary>
+    Public Property FalscheBestaetigung As String
     Public ReadOnly Port As SerialPort
     Private ReadOnly _socat As Process
     Private ReadOnly _leser As Thread
@@ -133,7 +141,7 @@ Public Class Geraeteleitung
                 SyncLock Befehle
                     Befehle.Add(befehl)
                 End SyncLock
-                If Antworten Then Port.Write(If(befehl.StartsWith("!+x?"), Frame, "S" & befehl.Substring(0, 14) & "E"))
+                Port.Write(If(befehl.StartsWith("!+x?"), Frame, If(FalscheBestaetigung, "S" & befehl.Substring(0, 14) & "E")))
                 sb.Clear()
             End If
         End While
