@@ -52,7 +52,7 @@ Public Class Umgebung
 
     ''' <summary>
     ''' Answers the next message boxes and input boxes as a user would: the button with the given
-    ''' text, or for an input box the text to type. Returns the captions of the dialogs answered.
+    ''' text, or for an input box or file dialog the text to type, or Schließen to close it. Returns the captions of the dialogs answered.
     ''' </summary>
     Public Shared Function DialogeBeantworten(ParamArray antworten As String()) As List(Of String)
         Dim offen As New Queue(Of String)(antworten)
@@ -69,6 +69,10 @@ Public Class Umgebung
                 bekannt.Add(dialog)
                 titel.Add(dialog.Text)
                 Dim antwort = offen.Dequeue()
+                If antwort = "Schließen" Then
+                    dialog.Close()
+                    Return
+                End If
                 Dim eingabe = Alle(dialog).FirstOrDefault(Function(c) TypeOf c Is TextBox OrElse (TypeOf c Is ComboBox AndAlso DirectCast(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown))
                 If eingabe IsNot Nothing Then
                     eingabe.Text = antwort
