@@ -56,6 +56,24 @@ Public Class VerbindungTests
     End Sub
 
     <Fact>
+    Public Sub StartIsRefusedWithoutChannelCompletePlanOrWithinTheDeviceLimit()
+        Using leitung As New Geraeteleitung(), fenster As New FenviLor()
+            Umgebung.Zeigen(fenster)
+            Umgebung.Warten(Function() fenster.btnStart.Enabled AndAlso fenster.ucZustand.FirmwareBekannt)
+            fenster.ucDesigner.Zuruecksetzen()
+            Dim titel = Umgebung.DialogeBeantworten("OK", "OK", "OK")
+            fenster.btnStart.PerformClick()
+            fenster.chkKanal1.Checked = True
+            fenster.btnStart.PerformClick()
+            fenster.ucDesigner.SetProfil({New ProfilSchritt(351D, TimeSpan.FromSeconds(5))})
+            fenster.btnStart.PerformClick()
+            Assert.Equal({"Kein Kanal", "Stromplan unvollständig", "Höchststrom überschritten"}, titel)
+            Assert.False(fenster.ucVerbindung.Laeuft)
+            Assert.DoesNotContain(leitung.Gesendet(), Function(b) b.StartsWith("!+5"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PlanRunsOnTheCheckedChannelsIsStoredAndSwitchesOff()
         Using leitung As New Geraeteleitung(), fenster As New FenviLor()
             Umgebung.Zeigen(fenster)
