@@ -55,11 +55,16 @@ Public Class VerbindungTests
         End Using
     End Sub
 
+    ' Shows the main window and waits until it is connected and has a first reading.
+    Private Shared Sub Verbunden(fenster As FenviLor)
+        Umgebung.Zeigen(fenster)
+        Umgebung.Warten(Function() fenster.btnStart.Enabled AndAlso fenster.ucZustand.FirmwareBekannt)
+    End Sub
+
     <Fact>
     Public Sub StartIsRefusedWithoutChannelCompletePlanOrWithinTheDeviceLimit()
         Using leitung As New Geraeteleitung(), fenster As New FenviLor()
-            Umgebung.Zeigen(fenster)
-            Umgebung.Warten(Function() fenster.btnStart.Enabled AndAlso fenster.ucZustand.FirmwareBekannt)
+            Verbunden(fenster)
             fenster.ucDesigner.Zuruecksetzen()
             Dim titel = Umgebung.DialogeBeantworten("OK", "OK", "OK")
             fenster.btnStart.PerformClick()
@@ -76,8 +81,7 @@ Public Class VerbindungTests
     <Fact>
     Public Sub PlanRunsOnTheCheckedChannelsIsStoredAndSwitchesOff()
         Using leitung As New Geraeteleitung(), fenster As New FenviLor()
-            Umgebung.Zeigen(fenster)
-            Umgebung.Warten(Function() fenster.btnStart.Enabled AndAlso fenster.ucZustand.FirmwareBekannt)
+            Verbunden(fenster)
             fenster.cmbProgramme.Text = "Zweistufig"
             fenster.ucDesigner.SetProfil({New ProfilSchritt(200D, TimeSpan.FromSeconds(2)), New ProfilSchritt(300D, TimeSpan.FromSeconds(3))})
             fenster.chkKanal1.Checked = True
@@ -101,8 +105,7 @@ Public Class VerbindungTests
     <Fact>
     Public Sub StopEndsTheRunAndWrongConfirmationsAbortIt()
         Using leitung As New Geraeteleitung(), fenster As New FenviLor()
-            Umgebung.Zeigen(fenster)
-            Umgebung.Warten(Function() fenster.btnStart.Enabled AndAlso fenster.ucZustand.FirmwareBekannt)
+            Verbunden(fenster)
             fenster.ucDesigner.SetProfil({New ProfilSchritt(100D, TimeSpan.FromSeconds(60))})
             fenster.chkKanal2.Checked = True
             fenster.btnStart.PerformClick()
