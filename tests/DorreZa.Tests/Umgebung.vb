@@ -161,7 +161,8 @@ Public Class Geraeteleitung
         _aktiv = False
         _leser?.Join(1000)
         Port.Close()
-        If Not _socat.HasExited Then _socat.Kill()
+        ' SIGTERM lets socat remove its links.
+        If Not _socat.HasExited Then Process.Start("kill", _socat.Id.ToString()).WaitForExit()
         _socat.WaitForExit()
     End Sub
 End Class
