@@ -8,8 +8,7 @@ Module Programm
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
         Dim installiert As String = Installation.InstallationsOrdner()
-        If installiert IsNot Nothing AndAlso String.Equals(IO.Path.GetFullPath(installiert).TrimEnd(IO.Path.DirectorySeparatorChar),
-                                                           IO.Path.GetFullPath(Application.StartupPath).TrimEnd(IO.Path.DirectorySeparatorChar),
+        If installiert IsNot Nothing AndAlso String.Equals(IO.Path.Combine(installiert, "FenviLor.exe"), Application.ExecutablePath,
                                                            StringComparison.OrdinalIgnoreCase) Then
             Application.Run(New FenviLor())
         Else

@@ -9,8 +9,6 @@ Namespace Global.System.Windows.Forms.DataVisualization.Charting
     Public Enum ChartDashStyle
         NotSet
         Dash
-        DashDot
-        DashDotDot
         Dot
         Solid
     End Enum
@@ -18,7 +16,6 @@ Namespace Global.System.Windows.Forms.DataVisualization.Charting
     Public Enum AxisEnabled
         Auto
         [True]
-        [False]
     End Enum
 
     Public Enum AxisType
@@ -27,22 +24,17 @@ Namespace Global.System.Windows.Forms.DataVisualization.Charting
     End Enum
 
     Public Enum SeriesChartType
-        Point
         Line
     End Enum
 
     Public Enum MarkerStyle
         None
-        Square
         Circle
         Diamond
     End Enum
 
     Public Enum Docking
-        Top
-        Right
         Bottom
-        Left
     End Enum
 
     Public Class FormatNumberEventArgs
