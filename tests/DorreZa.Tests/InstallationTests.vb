@@ -1,8 +1,8 @@
 <Collection("FenviLor")>
 Public Class InstallationTests
 
-    Private Shared Function FensterErscheint(programm As Process, titel As String) As Boolean
-        Dim suche = Process.Start(New ProcessStartInfo("timeout", $"60 xdotool search --sync --onlyvisible --pid {programm.Id} --name ""^{titel}$""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    Private Shared Function FensterErscheint(programm As Process, titel As String, Optional danach As String = "") As Boolean
+        Dim suche = Process.Start(New ProcessStartInfo("timeout", $"60 xdotool search --sync --onlyvisible --pid {programm.Id} --name ""^{titel}$"" {danach}") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         suche.WaitForExit()
         Return suche.ExitCode = 0
     End Function
@@ -13,11 +13,15 @@ Public Class InstallationTests
 
     <Fact>
     Public Sub BuildOpensSetupAndInstalledCopyOpensMainWindow()
+        ' The setup follows the stored language, and its Cancel button ends the program.
+        Database.EinstellungSchreiben("Anzeige.Sprache", "en")
         Dim build = Starten(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FenviLor.exe"))
         Try
             Assert.True(FensterErscheint(build, "FenviLor - Setup"))
+            Assert.True(FensterErscheint(build, "Cancel", "mousemove --window %1 5 5 click 1"))
+            Assert.True(build.WaitForExit(10000))
         Finally
-            build.Kill()
+            If Not build.HasExited Then build.Kill()
         End Try
 
         Dim ziel = Path.Combine(Umgebung.Ordner, "start")
