@@ -39,10 +39,8 @@ Public Module Database
     ''' nicht existiert – so ist die Initialisierung immer sicher wiederholbar.
     ''' </summary>
     Public Sub Initialize()
-        ' The flag is set before any work is done, so if setup throws, later calls in the same
-        ' process skip it and do not retry.
+        ' The flag is set only after the work is done, so if setup throws, the next call retries.
         If _initialisiert Then Return
-        _initialisiert = True
 
         ' Datenbank über das Installationsmodul bereitstellen.
         Installation.DatenbankBereitstellen()
@@ -97,6 +95,7 @@ Public Module Database
             ' werden, sonst existiert sie in älteren Datenbanken nicht.
             SpalteErgaenzen(con, "Lauf", "Name", "TEXT")
         End Using
+        _initialisiert = True
     End Sub
 
     ' Ergänzt eine Spalte in einer bereits bestehenden Tabelle,
