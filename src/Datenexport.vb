@@ -123,7 +123,13 @@ Public Class Datenexport
 
         ' Liste neu laden und den soeben abgeschlossenen Lauf auswählen
         ' (z. B. um ihn sofort zu exportieren).
-        ListeAktualisieren()
+        Try
+            ListeAktualisieren()
+        Catch
+            ' An unreadable database is not reported here: the run has ended locally, and a failed
+            ' write shows its own message.
+            Return
+        End Try
         ' Selects the run that just ended so it can be exported at once. If it is not in the list,
         ' the previous selection stays.
         For i = 0 To cmbLauf.Items.Count - 1

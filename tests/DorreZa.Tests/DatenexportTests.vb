@@ -40,6 +40,25 @@ Public Class DatenexportTests
     End Sub
 
     <Fact>
+    Public Sub AFailedWriteEndsTheRecordingWithAMessage()
+        ' Reconnected, the recording starts before the first reading, which is then written at once.
+        _export.VerbindungAktualisieren(False)
+        _export.VerbindungAktualisieren(True)
+        _export.btnmauelleAufzeichnung.PerformClick()
+        Dim db = Installation.DatenbankPfad
+        File.Move(db, db & ".weg")
+        Try
+            Dim titel = Umgebung.DialogeBeantworten("OK")
+            _export.MesswerteEmpfangen(_werte)
+            Assert.Equal({"Fehler"}, titel)
+            Assert.False(_export.AufzeichnungLaeuft)
+        Finally
+            File.Delete(db)
+            File.Move(db & ".weg", db)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DeletingTheOldestRunsAsksFirstAndKeepsTheRunningOnes()
         Dim alt = {Database.LaufBeginnen("L1"), Database.LaufBeginnen("L2"), Database.LaufBeginnen("L3")}
         _export.StromplanLaufId = alt(1)
