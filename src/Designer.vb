@@ -340,6 +340,8 @@ Partial Public Class Designer
         Else
             dauerOk = TryParseDauer(dauerText, dauer) AndAlso dauer <= MaxDauer
         End If
+        ' A row left at the default current and 00:00:00 is empty even when MinStrom is above 0.
+        If dauerOk AndAlso dauer <= TimeSpan.Zero AndAlso stromText = StandardStrom Then Return 0
         If Not stromOk OrElse Not dauerOk Then Return 2
         ' A nonzero current with duration 00:00:00 still counts as an empty row, so it is left out
         ' of the profile and the step count. Errors are checked first, so an invalid current is
@@ -354,12 +356,13 @@ Partial Public Class Designer
         Dim teile() As String = text.Trim().Split(":"c)
         If teile.Length <> 3 Then Return False
         Dim st As Integer, mi As Integer, se As Integer
-        ' Hours have no upper bound here, so "12:30:00" parses as 12.5 hours and only the MaxDauer
-        ' check in the callers rejects it. Minutes and seconds must lie between 0 and 59.
+        ' Any hours part is accepted, and only the MaxDauer check in the callers rejects it. Hours
+        ' beyond MaxDauer count as one hour more than it, so "12:30:00" gives 11:30:00 and a long
+        ' hours part cannot overflow the TimeSpan. Minutes and seconds must lie between 0 and 59.
         If Not Integer.TryParse(teile(0), st) OrElse st < 0 Then Return False
         If Not Integer.TryParse(teile(1), mi) OrElse mi < 0 OrElse mi > 59 Then Return False
         If Not Integer.TryParse(teile(2), se) OrElse se < 0 OrElse se > 59 Then Return False
-        ts = New TimeSpan(st, mi, se)
+        ts = New TimeSpan(Math.Min(st, CInt(MaxDauer.TotalHours) + 1), mi, se)
         Return True
     End Function
 

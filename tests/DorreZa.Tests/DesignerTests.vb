@@ -87,6 +87,11 @@ Public Class DesignerTests
         _designer.dgv.Rows(4).Cells(_designer.colDauer.Index).Value = "11:00:00"
         Assert.False(_designer.IstGueltig(fehler))
         Assert.Equal("Zeile 5: Strom oder Dauer ist ungültig.", fehler)
+
+        ' With a lowest current above 0, the unused rows at 0 mA stay empty rows.
+        _designer.MinStrom = 50D
+        _designer.SetProfil({New ProfilSchritt(100D, TimeSpan.FromSeconds(5))})
+        Assert.True(_designer.IstGueltig(fehler), fehler)
     End Sub
 
 End Class
