@@ -123,6 +123,10 @@ Public Class Zustandsuebersicht
         ' A missing label becomes "", which splits into one part and is rejected below. Part 0 is
         ' not evaluated.
         Dim teile() As String = (If(bezeichnung, "")).Trim().Split("_"c)
+        ' Reset first, so a label that cannot be read leaves no version of the previous device.
+        _firmwareVeraltet = False
+        _firmwareHauptversion = -1
+        _firmwareMinorversion = -1
         Dim hauptversion As Integer
         If teile.Length < 3 OrElse _
            Not Integer.TryParse(teile(1), hauptversion) Then
@@ -175,6 +179,9 @@ Public Class Zustandsuebersicht
                            End Sub)
         lblGrenzwerte.Text = ""
         _firmwareBekannt = False
+        _firmwareVeraltet = False
+        _firmwareHauptversion = -1
+        _firmwareMinorversion = -1
         ' With no stored data, SpracheAnwenden draws nothing until the next Anzeigen.
         _letzteDaten = Nothing
     End Sub

@@ -30,6 +30,7 @@ Public Class VerbindungTests
             Assert.False(fenster.ucVerbindung.IstVerbunden)
             Assert.Equal("getrennt", fenster.lblStatus.Text)
             Assert.Equal("", zustand.txtTypnummer.Text)
+            Assert.Equal((-1, -1), (zustand.FirmwareHauptversion, zustand.FirmwareMinorversion))
             Assert.True(fenster.chkKanal4.Visible)
             Assert.Equal("0", Database.EinstellungLesen("Verbindung.Offen"))
         End Using
@@ -52,6 +53,12 @@ Public Class VerbindungTests
             Assert.Equal("Firmware veraltet", titel(0))
             Assert.False(fenster.ucVerbindung.Laeuft)
             Assert.DoesNotContain(leitung.Gesendet(), Function(b) b.StartsWith("!+5"))
+
+            ' A firmware label that cannot be read forgets the version of the one before.
+            leitung.Frame = Geraeteleitung.Messwerte("4035", "V_x", "0&3&0&3")
+            Umgebung.Warten(Function() Not fenster.ucZustand.FirmwareBekannt)
+            Assert.False(fenster.ucZustand.FirmwareIstVeraltet)
+            Assert.Equal((-1, -1), (fenster.ucZustand.FirmwareHauptversion, fenster.ucZustand.FirmwareMinorversion))
         End Using
     End Sub
 
