@@ -168,6 +168,8 @@ Public Class Updater_COM
                         'Ladezyklus 4
                     Case 768 To 1023
                         hex_adresse = i_packet - 768
+                    Case Else
+                        hex_adresse = i_packet Mod 256
                 End Select
 
                 temp_packet(0) = 1 ' STX
@@ -411,7 +413,13 @@ abbruch:
         If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Function
         Dim binary_file As String = OpenFileDialog1.FileName
 
-        Dim bytebin As Byte() = File.ReadAllBytes(binary_file)
+        Dim bytebin As Byte()
+        Try
+            bytebin = File.ReadAllBytes(binary_file)
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
+            Exit Function
+        End Try
         ' 128 data bytes per packet. The remainder goes into one padded last packet.
         Dim Bytebinpakete As Integer = bytebin.Length \ 128
         Dim Bytebinpakete_rest As Integer = bytebin.Length Mod 128
@@ -419,6 +427,7 @@ abbruch:
         ' Saved so the port can be put back as it was after the update.
         Dim wasOpen As Boolean = ser_port.IsOpen
         Dim origBaud As Integer = ser_port.BaudRate
+        Dim origName As String = ser_port.PortName
 
         Try
             ' PortName cannot be changed while the port is open.
@@ -467,6 +476,7 @@ abbruch:
         ' Verbindung wiederherstellen
         Try
             ser_port.Close()
+            ser_port.PortName = origName
             ser_port.BaudRate = origBaud
             ser_port.DataBits = 8
             ser_port.Parity = Parity.None
