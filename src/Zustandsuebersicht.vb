@@ -179,9 +179,8 @@ Public Class Zustandsuebersicht
                            End Sub)
         lblGrenzwerte.Text = ""
         _firmwareBekannt = False
-        _firmwareVeraltet = False
-        _firmwareHauptversion = -1
-        _firmwareMinorversion = -1
+        ' No label resets the firmware versions and the outdated flag as well.
+        FirmwareAuswerten(Nothing)
         ' With no stored data, SpracheAnwenden draws nothing until the next Anzeigen.
         _letzteDaten = Nothing
     End Sub
