@@ -29,7 +29,7 @@ Partial Class Datenexport
         Me.lblLauf           = New System.Windows.Forms.Label()
         Me.cmbLauf           = New System.Windows.Forms.ComboBox()
         Me.btnExport         = New System.Windows.Forms.Button()
-        Me.btnmauelleAufzeichnung = New System.Windows.Forms.Button()
+        Me.btnManuelleAufzeichnung = New System.Windows.Forms.Button()
         Me.tb_manuell_aufzeichnung = New System.Windows.Forms.TextBox()
         Me.Label1            = New System.Windows.Forms.Label()
         Me.btnAelteste10Loeschen = New System.Windows.Forms.Button()
@@ -64,14 +64,14 @@ Partial Class Datenexport
         Me.btnExport.Text     = "Datenexport"
         Me.btnExport.UseVisualStyleBackColor = True
         '
-        'btnmauelleAufzeichnung
+        'btnManuelleAufzeichnung
         '
-        Me.btnmauelleAufzeichnung.Location = New System.Drawing.Point(3, 3)
-        Me.btnmauelleAufzeichnung.Name     = "btnmauelleAufzeichnung"
-        Me.btnmauelleAufzeichnung.Size     = New System.Drawing.Size(271, 27)
-        Me.btnmauelleAufzeichnung.TabIndex = 3
-        Me.btnmauelleAufzeichnung.Text     = "Manuelle Aufzeichnung"
-        Me.btnmauelleAufzeichnung.UseVisualStyleBackColor = True
+        Me.btnManuelleAufzeichnung.Location = New System.Drawing.Point(3, 3)
+        Me.btnManuelleAufzeichnung.Name     = "btnManuelleAufzeichnung"
+        Me.btnManuelleAufzeichnung.Size     = New System.Drawing.Size(271, 27)
+        Me.btnManuelleAufzeichnung.TabIndex = 3
+        Me.btnManuelleAufzeichnung.Text     = "Manuelle Aufzeichnung"
+        Me.btnManuelleAufzeichnung.UseVisualStyleBackColor = True
         '
         'tb_manuell_aufzeichnung
         '
@@ -107,7 +107,7 @@ Partial Class Datenexport
         Me.Controls.Add(Me.btnAelteste10Loeschen)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.tb_manuell_aufzeichnung)
-        Me.Controls.Add(Me.btnmauelleAufzeichnung)
+        Me.Controls.Add(Me.btnManuelleAufzeichnung)
         Me.Controls.Add(Me.lblLauf)
         Me.Controls.Add(Me.cmbLauf)
         Me.Controls.Add(Me.btnExport)
@@ -118,7 +118,7 @@ Partial Class Datenexport
 
     End Sub
 
-    Friend WithEvents btnmauelleAufzeichnung As Button
+    Friend WithEvents btnManuelleAufzeichnung As Button
     Friend WithEvents tb_manuell_aufzeichnung As TextBox
     Friend WithEvents Label1 As Label
     Friend WithEvents btnAelteste10Loeschen As Button

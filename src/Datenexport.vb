@@ -45,7 +45,7 @@ Public Class Datenexport
             AufzeichnungBeenden()
             _letzteWerte = Nothing
         End If
-        btnmauelleAufzeichnung.Enabled = verbunden
+        btnManuelleAufzeichnung.Enabled = verbunden
     End Sub
 
     ''' <summary>
@@ -62,7 +62,7 @@ Public Class Datenexport
         End If
     End Sub
 
-    Private Sub btnmauelleAufzeichnung_Click(sender As Object, e As EventArgs) Handles btnmauelleAufzeichnung.Click
+    Private Sub btnManuelleAufzeichnung_Click(sender As Object, e As EventArgs) Handles btnManuelleAufzeichnung.Click
         If AufzeichnungLaeuft Then
             AufzeichnungBeenden()
         Else
@@ -97,7 +97,7 @@ Public Class Datenexport
         ' geschrieben werden kann und von Anfang an keine Werte verpasst werden.
         _ersterDatensatzGeschrieben = False
 
-        btnmauelleAufzeichnung.BackColor = Color.LightGreen
+        btnManuelleAufzeichnung.BackColor = Color.LightGreen
         tb_manuell_aufzeichnung.Enabled = False
 
         AufzeichnungSchreiben()
@@ -112,7 +112,7 @@ Public Class Datenexport
         ' recording state. A second call returns early.
         Dim abgeschlossenerLaufId As Long = _aufzeichnungLaufId
         _aufzeichnungLaufId = 0
-        btnmauelleAufzeichnung.UseVisualStyleBackColor = True
+        btnManuelleAufzeichnung.UseVisualStyleBackColor = True
         tb_manuell_aufzeichnung.Enabled = True
 
         Try
@@ -172,7 +172,7 @@ Public Class Datenexport
         If DesignMode Then Return
 
         ' Recording stays disabled until VerbindungAktualisieren(True) is called.
-        btnmauelleAufzeichnung.Enabled = False
+        btnManuelleAufzeichnung.Enabled = False
         ListeAktualisieren()
     End Sub
 

@@ -21,9 +21,9 @@ Public Class DatenexportTests
     <Fact>
     Public Sub ManualRecordingStoresANamedRunThatExportsAsCsv()
         _export.tb_manuell_aufzeichnung.Text = "Probe"
-        _export.btnmauelleAufzeichnung.PerformClick()
+        _export.btnManuelleAufzeichnung.PerformClick()
         Assert.True(_export.AufzeichnungLaeuft)
-        _export.btnmauelleAufzeichnung.PerformClick()
+        _export.btnManuelleAufzeichnung.PerformClick()
         Assert.False(_export.AufzeichnungLaeuft)
 
         Dim lauf = DirectCast(_export.cmbLauf.SelectedItem, Database.LaufEintrag)
@@ -44,7 +44,7 @@ Public Class DatenexportTests
         ' Reconnected, the recording starts before the first reading, which is then written at once.
         _export.VerbindungAktualisieren(False)
         _export.VerbindungAktualisieren(True)
-        _export.btnmauelleAufzeichnung.PerformClick()
+        _export.btnManuelleAufzeichnung.PerformClick()
         Dim db = Installation.DatenbankPfad
         File.Move(db, db & ".weg")
         Try
@@ -62,7 +62,7 @@ Public Class DatenexportTests
     Public Sub DeletingTheOldestRunsAsksFirstAndKeepsTheRunningOnes()
         Dim alt = {Database.LaufBeginnen("L1"), Database.LaufBeginnen("L2"), Database.LaufBeginnen("L3")}
         _export.StromplanLaufId = alt(1)
-        _export.btnmauelleAufzeichnung.PerformClick()
+        _export.btnManuelleAufzeichnung.PerformClick()
         Assert.Equal({"L1", "L3"}, Database.GetAeltesteLaeufe(2, {alt(1), 99L}).Select(Function(l) l.Name))
         Assert.Equal({"L1"}, Database.GetAeltesteLaeufe(1, {}).Select(Function(l) l.Name))
 
