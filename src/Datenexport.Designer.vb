@@ -44,7 +44,7 @@ Partial Class Datenexport
         Me.lblLauf.Name     = "lblLauf"
         Me.lblLauf.Size     = New System.Drawing.Size(148, 13)
         Me.lblLauf.TabIndex = 0
-        Me.lblLauf.Text     = "Datensatz in CVS exportieren:"
+        Me.lblLauf.Text     = "Datensatz in CSV exportieren:"
         '
         'cmbLauf
         '

@@ -127,7 +127,7 @@ Public Module Lokalisierung
         {"Manuelle Aufzeichnung", "Manual recording"},
         {"Älteste 10 Läufe löschen", "Delete 10 oldest runs"},
         {"Bezeichnung manuelle Datenerfassung", "Name of manual recording"},
-        {"Datensatz in CVS exportieren:", "Export dataset to CSV:"},
+        {"Datensatz in CSV exportieren:", "Export dataset to CSV:"},
         {"Serieller Port:", "Serial port:"},
         {"Ports aktualisieren", "Refresh ports"},
         {"Verbinden mit KSQ-Unit", "Connect to KSQ unit"},
