@@ -31,9 +31,9 @@ Public Class FenviLor
     Private _einKanalModusAktiv As Boolean = False
 
     Private Sub FenviLor_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Installation.IconSetzen(Me)            ' Desktop-Icon + lokales Programmsymbol (Spec 8)
+        Installation.IconSetzen(Me)            ' Desktop-Icon + lokales Programmsymbol
         Database.Initialize()
-        Lokalisierung.Laden()                  ' Spracheinstellung (Spec 10) bucht Texte um
+        Lokalisierung.Laden()                  ' Spracheinstellung bucht Texte um
         ProgrammListeAktualisieren()
         NeuestenStromplanLaden()
         ucVerbindung.StromplanProvider =
@@ -358,7 +358,8 @@ Public Class FenviLor
 
     Private Sub FirmwareWarnungAnzeigen()
         Dim aktuell As String = String.Format("V_{0}_{1}", ucZustand.FirmwareHauptversion, ucZustand.FirmwareMinorversion)
-        Dim erforderlich As String = String.Format("V_{0}_{1}", 3, 20) ' 3 = Hauptversion, 20 = Mindest-Minorversion
+        Dim erforderlich As String = String.Format("V_{0}_{1}", Zustandsuebersicht.FirmwareMindestHauptversion,
+                                                   Zustandsuebersicht.FirmwareMindestMinorversion)
         MessageBox.Show(Me, Lokalisierung.Txt(
                             "Die Firmwareversion des angeschlossenen Geräts (" & aktuell & ") ist veraltet " &
                             "und muss aktualisiert werden." & vbCrLf & vbCrLf &
@@ -422,11 +423,11 @@ Public Class FenviLor
     End Sub
 
     Private Sub NeuestenStromplanLaden()
-        Dim namen As String = Database.GetNeuesterProgrammName()
-        If Not String.IsNullOrEmpty(namen) Then
-            ucDesigner.SetProfil(Database.ProgrammLaden(namen))
-            cmbProgramme.SelectedItem = namen
-            If cmbProgramme.SelectedIndex < 0 Then cmbProgramme.Text = namen
+        Dim name As String = Database.GetNeuesterProgrammName()
+        If Not String.IsNullOrEmpty(name) Then
+            ucDesigner.SetProfil(Database.ProgrammLaden(name))
+            cmbProgramme.SelectedItem = name
+            If cmbProgramme.SelectedIndex < 0 Then cmbProgramme.Text = name
         End If
     End Sub
 
@@ -460,8 +461,7 @@ Public Class FenviLor
             Exit Sub
         End If
 
-        Dim profil = Database.ProgrammLaden(key)
-        ucDesigner.SetProfil(profil)   ' lädt Schritte und prüft sie gegen die Grenze
+        ucDesigner.SetProfil(Database.ProgrammLaden(key))   ' lädt Schritte und prüft sie gegen die Grenze
     End Sub
 
     Private Sub btnSpeichern_Click(sender As Object, e As EventArgs) Handles btnSpeichern.Click
