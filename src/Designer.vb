@@ -14,7 +14,7 @@ Partial Public Class Designer
     Inherits UserControl
 
     ' ------------------------------------------------------------------
-    ' Konstanten und Gegrenzer
+    ' Konstanten und Grenzen
     ' ------------------------------------------------------------------
 
     Public Const MaxSchritte As Integer = 10
@@ -77,9 +77,9 @@ Partial Public Class Designer
 #End Region
 
     ' ------------------------------------------------------------------
-    ' Einstellrad
+    ' Einstellungen
     ' ------------------------------------------------------------------
-#Region "Einstellrad"
+#Region "Einstellungen"
     Public Property MinStrom() As Decimal
         Get
             Return _minStrom
