@@ -189,7 +189,7 @@ Public Class StromplanChart
         Else
             ' CInt rounds halves to even, so 2400 becomes 2000, 2500 becomes 2000 and 3500 becomes
             ' 4000. The clamp keeps the result inside Minimum..Maximum.
-            wert = CInt(wert / CDbl(StromSchritt)) * StromSchritt
+            wert = CInt(wert / StromSchritt) * StromSchritt
             wert = Math.Max(trkStromMax.Minimum, Math.Min(wert, trkStromMax.Maximum))
         End If
         If wert <> trkStromMax.Value Then trkStromMax.Value = wert   ' löst ValueChanged aus
@@ -227,13 +227,13 @@ Public Class StromplanChart
         Dim s As Series = chart.Series("Stromplan")
         s.Points.Clear()
         Dim sek As Double = 0
-        For Each k In schritte
+        For Each schritt In schritte
             ' Each step adds one point at its start and one at its end with the same current, so
             ' the line chart draws flat steps joined by vertical jumps. With no steps the series
             ' stays empty and _gesamtSekunden is 0.
-            s.Points.AddXY(sek, CDbl(k.Strom))
-            sek += k.Dauer.TotalSeconds
-            s.Points.AddXY(sek, CDbl(k.Strom))
+            s.Points.AddXY(sek, CDbl(schritt.Strom))
+            sek += schritt.Dauer.TotalSeconds
+            s.Points.AddXY(sek, CDbl(schritt.Strom))
         Next
         _gesamtSekunden = sek
     End Sub
@@ -288,7 +288,7 @@ Public Class StromplanChart
             ' _aktiveKanaele holds channel numbers 1..4 while the arrays are indexed 0..3, hence
             ' kanal + 1. A missing or short betriebszustand array counts as no fault.
             If stromplanLaeuft AndAlso _aktiveKanaele.Contains(kanal + 1) AndAlso betriebszustand IsNot Nothing AndAlso kanal < betriebszustand.Length AndAlso betriebszustand(kanal) = 1 Then
-                FehlerSpalteAktualisieren(kanal, sek)
+                FehlerLinieAktualisieren(kanal, sek)
             Else
                 ' Clearing only the reference ends the band. A fault that returns later opens a
                 ' new strip at that time instead of stretching the old one over the gap.
@@ -301,7 +301,7 @@ Public Class StromplanChart
     ''' Führt pro Kanal eine zusammenhängende Fehler-Linie, die wächst,
     ''' solange der Fehler anhält
     ''' </summary>
-    Private Sub FehlerSpalteAktualisieren(kanal As Integer, sekunden As Double)
+    Private Sub FehlerLinieAktualisieren(kanal As Integer, sekunden As Double)
         If _chartArea Is Nothing Then Exit Sub
 
         If _fehlerAktiv(kanal) Is Nothing Then
