@@ -27,13 +27,13 @@ Partial Class Updater_COM
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
         Me.Label_Update = New System.Windows.Forms.Label()
-        Me.Label = New System.Windows.Forms.GroupBox()
+        Me.GroupBox_Update = New System.Windows.Forms.GroupBox()
         Me.TextBox_Message = New System.Windows.Forms.RichTextBox()
         Me.Label2 = New System.Windows.Forms.Label()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.CB_Com_Ports = New System.Windows.Forms.ComboBox()
         Me.ContextMenuStrip1 = New System.Windows.Forms.ContextMenuStrip(Me.components)
-        Me.Label.SuspendLayout()
+        Me.GroupBox_Update.SuspendLayout()
         Me.SuspendLayout()
         '
         'B_Update_Starten
@@ -66,22 +66,22 @@ Partial Class Updater_COM
         Me.Label_Update.TabIndex = 3
         Me.Label_Update.Text = "Status"
         '
-        'Label
+        'GroupBox_Update
         '
-        Me.Label.Controls.Add(Me.TextBox_Message)
-        Me.Label.Controls.Add(Me.Label2)
-        Me.Label.Controls.Add(Me.Label1)
-        Me.Label.Controls.Add(Me.CB_Com_Ports)
-        Me.Label.Controls.Add(Me.ProgressBar1)
-        Me.Label.Controls.Add(Me.Label_Update)
-        Me.Label.Controls.Add(Me.B_Update_Starten)
-        Me.Label.Dock = System.Windows.Forms.DockStyle.Fill
-        Me.Label.Location = New System.Drawing.Point(0, 0)
-        Me.Label.Name = "Label"
-        Me.Label.Size = New System.Drawing.Size(507, 327)
-        Me.Label.TabIndex = 4
-        Me.Label.TabStop = False
-        Me.Label.Text = "Start Firmware Update"
+        Me.GroupBox_Update.Controls.Add(Me.TextBox_Message)
+        Me.GroupBox_Update.Controls.Add(Me.Label2)
+        Me.GroupBox_Update.Controls.Add(Me.Label1)
+        Me.GroupBox_Update.Controls.Add(Me.CB_Com_Ports)
+        Me.GroupBox_Update.Controls.Add(Me.ProgressBar1)
+        Me.GroupBox_Update.Controls.Add(Me.Label_Update)
+        Me.GroupBox_Update.Controls.Add(Me.B_Update_Starten)
+        Me.GroupBox_Update.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.GroupBox_Update.Location = New System.Drawing.Point(0, 0)
+        Me.GroupBox_Update.Name = "GroupBox_Update"
+        Me.GroupBox_Update.Size = New System.Drawing.Size(507, 327)
+        Me.GroupBox_Update.TabIndex = 4
+        Me.GroupBox_Update.TabStop = False
+        Me.GroupBox_Update.Text = "Start Firmware Update"
         '
         'TextBox_Message
         '
@@ -126,11 +126,11 @@ Partial Class Updater_COM
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.Controls.Add(Me.Label)
+        Me.Controls.Add(Me.GroupBox_Update)
         Me.Name = "Updater_COM"
         Me.Size = New System.Drawing.Size(507, 327)
-        Me.Label.ResumeLayout(False)
-        Me.Label.PerformLayout()
+        Me.GroupBox_Update.ResumeLayout(False)
+        Me.GroupBox_Update.PerformLayout()
         Me.ResumeLayout(False)
 
     End Sub
@@ -139,7 +139,7 @@ Partial Class Updater_COM
     Friend WithEvents ProgressBar1 As ProgressBar
     Friend WithEvents OpenFileDialog1 As OpenFileDialog
     Friend WithEvents Label_Update As Label
-    Public WithEvents Label As GroupBox
+    Public WithEvents GroupBox_Update As GroupBox
     Friend WithEvents CB_Com_Ports As ComboBox
     Friend WithEvents Label2 As Label
     Friend WithEvents Label1 As Label

@@ -72,8 +72,7 @@ Public Class Updater_COM
 
     'Firmware Updater
     Private Function FirmwareUebertragen(port As SerialPort, bytebin() As Byte, Bytebinpakete As Integer, Bytebinpakete_rest As Integer) As Integer
-        Dim error_code_local As Integer
-        Dim _abbruchflag As Integer = 0
+        Dim abbruchflag As Integer = 0
         Dim serialbuffer As Integer
         Dim received_byte As Byte
         Dim pointerbin As Integer
@@ -82,11 +81,10 @@ Public Class Updater_COM
         ' = checksum.
         Dim temp_packet(131) As Byte
         Dim checksumme As Byte
-        Dim abbruchflag2 As Integer
+        Dim versuche As Integer
         Dim i_packet As Integer
-        Dim temp_int As Byte
+        Dim packet_pos As Byte
         Dim checksumme1 As Integer
-        Dim checksumme2 As Integer
         Dim ladebytes As Byte
 
         gutpakete = 0
@@ -97,7 +95,7 @@ Public Class Updater_COM
         port.WriteTimeout = 2000
         ' Sends "{" (byte 123) about every 30 ms until the device echoes 123. After more than 1000
         ' tries, at least about 30 s, the result is 100.
-        Do While _abbruchflag <= 0
+        Do While abbruchflag <= 0
             port.Write("{")
             Thread.Sleep(30)
             serialbuffer = port.BytesToRead
@@ -107,22 +105,22 @@ Public Class Updater_COM
                 ' cannot be read as the next reply.
                 port.DiscardInBuffer()
                 If received_byte = 123 Then
-                    _abbruchflag = 1
+                    abbruchflag = 1
                     port.Write("{")
                 End If
             End If
-            If abbruchflag2 > 1000 Then
-                _abbruchflag = 100
+            If versuche > 1000 Then
+                abbruchflag = 100
             End If
             If update_abbrechen = True Then
-                _abbruchflag = 99
+                abbruchflag = 99
             End If
-            abbruchflag2 += 1
+            versuche += 1
         Loop
 
-        If _abbruchflag = 1 Then
-            abbruchflag2 = 0
-            Do While _abbruchflag <= 1 'Warte auf Antwortbyte 21
+        If abbruchflag = 1 Then
+            versuche = 0
+            Do While abbruchflag <= 1 'Warte auf Antwortbyte 21
                 ' At most about 20 polls of 100 ms, roughly 2 s, before the result is 101.
                 Thread.Sleep(100)
                 serialbuffer = port.BytesToRead
@@ -130,23 +128,23 @@ Public Class Updater_COM
                     received_byte = port.ReadByte
                     port.DiscardInBuffer()
                     If received_byte = 21 Then
-                        _abbruchflag = 2
+                        abbruchflag = 2
                     End If
                 End If
-                If abbruchflag2 >= 20 Then
-                    _abbruchflag = 101
+                If versuche >= 20 Then
+                    abbruchflag = 101
                 End If
                 If update_abbrechen = True Then
-                    _abbruchflag = 99
+                    abbruchflag = 99
                 End If
-                abbruchflag2 += 1
+                versuche += 1
             Loop
             ' Cancel (99) or a missing 21 (101) skips the transfer and returns that code.
-            If _abbruchflag <> 2 Then GoTo abbruch
+            If abbruchflag <> 2 Then GoTo abbruch
 
             'Übertragung Starten
             SetzeFortschrittSichtbar(True)
-            abbruchflag2 = 0
+            versuche = 0
             port.WriteTimeout = 2000
 
             ' Runs one step past the full packets so that the remainder packet is sent. For
@@ -175,13 +173,13 @@ Public Class Updater_COM
                 temp_packet(0) = 1 ' STX
                 temp_packet(1) = hex_adresse
                 temp_packet(2) = 255 - hex_adresse
-                temp_int = 3
+                packet_pos = 3
 
                 If i_packet < Bytebinpakete + 1 Then 'no Bytebinpakete_rest Packet
                     pointerbin = (i_packet - 1) * 128
                     For i = pointerbin To (i_packet - 1) * 128 + 127
-                        temp_packet(temp_int) = bytebin(i)
-                        temp_int = temp_int + 1
+                        temp_packet(packet_pos) = bytebin(i)
+                        packet_pos = packet_pos + 1
                     Next
                 End If
 
@@ -190,13 +188,13 @@ Public Class Updater_COM
                     ' result is still 3 and EOT follows. An empty file ends here directly after
                     ' the handshake.
                     If Bytebinpakete_rest = 0 Then 'ohne rest --> kein weiteres packet
-                        _abbruchflag = 3
+                        abbruchflag = 3
                         Exit For
                     Else 'Bytebinpakete_rest packet vorhanden --> letztes packet
                         pointerbin = (i_packet - 1) * 128 ' addiere anzahl bytes rest
                         For i = pointerbin To (i_packet - 1) * 128 + Bytebinpakete_rest - 1
-                            temp_packet(temp_int) = bytebin(i)
-                            temp_int = temp_int + 1
+                            temp_packet(packet_pos) = bytebin(i)
+                            packet_pos = packet_pos + 1
                         Next
 
                         ' Fills data positions after the remainder with 26 up to index 130. These
@@ -204,21 +202,19 @@ Public Class Updater_COM
                         For i = Bytebinpakete_rest To 128
                             temp_packet(i + 3) = 26
                         Next
-                        _abbruchflag = 3 'Nach dem letzten packet wird Abbruchsflag gesetzt
+                        abbruchflag = 3 'Nach dem letzten packet wird Abbruchsflag gesetzt
                     End If
                 End If
 
                 'Berechnung Checksumme
                 checksumme = 0
                 checksumme1 = 0
-                checksumme2 = 0
                 ' This is the sum of data bytes 3..130 mod 256, e.g. 240 + 32 = 272 → 16. Each
                 ' byte adds at most 255, so subtracting 256 once is enough.
                 For i = 3 To 130
                     checksumme1 = checksumme1 + temp_packet(i)
                     If checksumme1 > 255 Then
-                        checksumme2 = checksumme1 - 256
-                        checksumme1 = 0 + checksumme2
+                        checksumme1 = checksumme1 - 256
                     End If
                     checksumme = checksumme1
                 Next
@@ -252,23 +248,23 @@ Public Class Updater_COM
                     i_packet = i_packet - 1 ' Wiederhohen Paket
                     ' This counts failed packets over the whole transfer and is never reset per
                     ' packet. More than 10 in total abort with 102.
-                    abbruchflag2 += 1
+                    versuche += 1
                 End If
 
-                If abbruchflag2 > 10 Then
-                    _abbruchflag = 102
+                If versuche > 10 Then
+                    abbruchflag = 102
                     Exit For
                 End If
 
                 AktualisiereFortschritt(0, Bytebinpakete + 1, i_packet, $"{i_packet}/{Bytebinpakete}")
                 If update_abbrechen = True Then
-                    _abbruchflag = 99
+                    abbruchflag = 99
                     Exit For
                 End If
             Next i_packet
 
             'Übertragung Abschliessen
-            If _abbruchflag = 3 Then
+            If abbruchflag = 3 Then
                 ' A single EOT byte 4 is sent only after a complete transfer (3).
                 temp_packet(0) = 4
                 port.Write(temp_packet, 0, 1)
@@ -276,8 +272,7 @@ Public Class Updater_COM
         End If
 abbruch:
         ' 3 = success, 99 = cancelled, 100 = no echo, 101 = no 21, 102 = too many failures.
-        error_code_local = _abbruchflag
-        Return error_code_local
+        Return abbruchflag
     End Function
 
     Private Sub AktualisiereFortschritt(minimum As Integer,
@@ -404,10 +399,9 @@ abbruch:
         Dim com As String = CB_Com_Ports.SelectedItem.ToString()
 
         ' Datei öffnen
-        Dim OnlineFirmware As String = FirmwareOnline.FirmwareDownloadOrdner
         OpenFileDialog1.Filter = Lokalisierung.Txt("Firmware-Datei |*.bin", "Firmware file |*.bin")
         OpenFileDialog1.Title = Lokalisierung.Txt("Firmware-Datei lesen", "Read firmware file")
-        OpenFileDialog1.InitialDirectory = OnlineFirmware
+        OpenFileDialog1.InitialDirectory = FirmwareOnline.FirmwareDownloadOrdner
 
         ' Cancelling the dialog returns before the port is touched.
         If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Function
